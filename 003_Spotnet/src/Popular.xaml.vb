@@ -1,0 +1,13 @@
+Public Class Popular
+    Dim zSpots As List(Of Spot)
+    Public Sub Load(xSpots As List(Of Spot))
+        zSpots = xSpots
+        ' Returns at once; Load2 runs later, after higher-priority dispatcher work such as
+        ' rendering.
+        Me.Dispatcher.BeginInvoke(New Action(AddressOf Load2), Windows.Threading.DispatcherPriority.Background)
+    End Sub
+
+    Private Sub Load2()
+
+    End Sub
+End Class

@@ -1,0 +1,4 @@
+Imports System.Windows, System.Windows.Controls
+
+Public Class SplashKill
+End Class
