@@ -8,6 +8,8 @@ Public Class Popular
     End Sub
 
     Private Sub Load2()
-
+        For Each xSpot As Spot In zSpots
+            SP.Children.Add(New TextBlock With {.Text = xSpot.Title})
+        Next
     End Sub
 End Class

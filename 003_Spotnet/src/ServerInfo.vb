@@ -1,0 +1,8 @@
+Class ServerInfo
+End Class
+
+Enum ServerType
+    Headers
+    Download
+    Upload
+End Enum

@@ -1,0 +1,3 @@
+Public Class Spot
+    Public Title As String = ""
+End Class
