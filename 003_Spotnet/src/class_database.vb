@@ -48,9 +48,9 @@ Class cDatabase
         out = sModule.CreateDB()
         out.BeginLoadData()
         If Len(sFile) = 0 Then Return Nothing
-        Dim sr As New StreamReader(sFile, System.Text.Encoding.UTF8)
+        Using sr As New StreamReader(sFile, System.Text.Encoding.UTF8)
         fileSize = sModule.GetFileSize(sFile)
-        If DateDiff("s", DateTime.UtcNow, DateTime.Now) <> 3600 Then UTC2 = 3600 'Zomertijd
+        UTC2 = TimeZoneInfo.Local.GetUtcOffset(DateTime.Now).TotalSeconds 'Tijdzone en zomertijd
 
         uPos = SeekInfo.UpdatePos
         If SeekInfo.SeekPos > 0 Then
@@ -97,7 +97,7 @@ Class cDatabase
                         bEro = (IsEro(CInt(vContent(3)), vContent(7)) = 1)
                         If Not bShowAdult Then nft = Not bEro
                         If nft Then
-                            SpotId = hSize + FileID
+                            SpotId = CLng(hSize) + FileID
                             If Not idlist.ContainsKey(SpotId) Then
                                 out.Rows.Add(hSize, FileID, hCat, CInt(vContent(3)), CInt(vContent(4)), vContent(5), vContent(6), vContent(7), vContent(8), sTitle, bOverlap, sModule.EPOCH.AddSeconds(FileID + UTC2), sModule.TranslateCatShort(CInt(vContent(3)), CInt(vContent(4))), CInt(IIf(bEro, 1, 0)), sModule.StripChar(vContent(5), False), TranslateInfo(CInt(vContent(3)), vContent(7)))
                                 idlist.Add(SpotId, ID)
@@ -128,11 +128,12 @@ Class cDatabase
             End If
 
         End While
-        sr.Close()
+        End Using
 
         For Each DelID In ToDelete
             If idlist.ContainsKey(DelID) Then
                 TmpResult.Add(out.Rows(idlist(DelID)))
+                idlist.Remove(DelID)
             End If
         Next
         For Each tmpRow As DataRow In TmpResult

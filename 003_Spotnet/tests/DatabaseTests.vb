@@ -31,8 +31,9 @@ Public Class DatabaseTests
             SpotLine(200, 1000000100, 1, 0, "d9|", "Album B"),
             SpotLine(100, 1000000000, 0, 1, "d5|", "Film A again"),
             SpotLine(300, 1000000200, 0, 0, "d23|", "Adult C"),
-            SpotLine(400, 1000000300, 3, 2, "b1|", "App D"),
-            CommandLine("delete 1000000700"),
+            SpotLine(400000000, 1790000000, 3, 2, "b1|", "App D"),
+            CommandLine("delete 2190000000"),
+            CommandLine("delete 2190000000"),
             CommandLine("server sign.test"),
             CommandLine("version 2.5"),
             CommandLine("version 1.5")}
@@ -44,7 +45,7 @@ Public Class DatabaseTests
             Assert.Equal("Film A,Album B", Titles(db))
             Assert.Equal("Misdaad", CStr(db.Rows(0)("Genre")))
             Assert.Equal("WMV", CStr(db.Rows(0)("CatShort")))
-            Assert.Equal(New Date(2001, 9, 9), CDate(db.Rows(0)("Date")).Date)
+            Assert.Equal(New Date(2001, 9, 9, 1, 46, 40).Add(TimeZoneInfo.Local.GetUtcOffset(Date.Now)).Date, CDate(db.Rows(0)("Date")).Date)
             Assert.Equal("Klassiek", CStr(db.Rows(1)("Genre")))
             Assert.Equal("MP3", CStr(db.Rows(1)("CatShort")))
             Assert.Equal("sign.test", settings.SignServer)
