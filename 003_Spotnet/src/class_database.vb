@@ -13,8 +13,8 @@ Class cDatabase
 
         Dim out As DataTable
         Dim vContent() As String
-        Dim UTC2 As Integer = 0
-        Dim sDesc As String
+        Dim UtcOffset As Integer = 0
+        Dim sLine As String
         Dim hCat As Integer
         Dim hSize As Integer
         Dim FileID As Integer
@@ -40,7 +40,7 @@ Class cDatabase
         Dim uPos As Long
         Dim bOverlap As Integer
         Dim lFactor As Single
-        Dim nft As Boolean = True
+        Dim bShowSpot As Boolean = True
         '-----------------------
         Dim bShowAdult As Boolean = My.Settings.ShowAdult
         WantsCancel = False
@@ -50,7 +50,7 @@ Class cDatabase
         If Len(sFile) = 0 Then Return Nothing
         Using sr As New StreamReader(sFile, System.Text.Encoding.UTF8)
         fileSize = sModule.GetFileSize(sFile)
-        UTC2 = TimeZoneInfo.Local.GetUtcOffset(DateTime.Now).TotalSeconds 'Tijdzone en zomertijd
+        UtcOffset = TimeZoneInfo.Local.GetUtcOffset(DateTime.Now).TotalSeconds 'Tijdzone en zomertijd
 
         uPos = SeekInfo.UpdatePos
         If SeekInfo.SeekPos > 0 Then
@@ -68,8 +68,8 @@ Class cDatabase
 
         StopPos = SeekInfo.StopPos
         While Not sr.EndOfStream
-            sDesc = sr.ReadLine()
-            dbPosition += encoder.GetByteCount(sDesc) + 2
+            sLine = sr.ReadLine()
+            dbPosition += encoder.GetByteCount(sLine) + 2
             lFactor = (dbPosition / fileSize) * 99
             If Fix(lFactor) <> LastStat Then
                 LastStat = Fix(lFactor)
@@ -79,8 +79,8 @@ Class cDatabase
                     If (CallbackWorker.CancellationPending) Then WantsCancel = True
                 End If
             End If
-            If Len(sDesc) > 0 Then
-                vContent = Split(sDesc, vbTab)
+            If Len(sLine) > 0 Then
+                vContent = Split(sLine, vbTab)
                 If UBound(vContent) >= 9 Then
                     sTitle = vContent(9)
                     hCat = CInt(vContent(2))
@@ -93,13 +93,13 @@ Class cDatabase
                             If dbPosition >= (uPos - 1) Then bOverlap = 1
                         End If
 
-                        nft = True
+                        bShowSpot = True
                         bEro = (IsEro(CInt(vContent(3)), vContent(7)) = 1)
-                        If Not bShowAdult Then nft = Not bEro
-                        If nft Then
+                        If Not bShowAdult Then bShowSpot = Not bEro
+                        If bShowSpot Then
                             SpotId = CLng(hSize) + FileID
                             If Not idlist.ContainsKey(SpotId) Then
-                                out.Rows.Add(hSize, FileID, hCat, CInt(vContent(3)), CInt(vContent(4)), vContent(5), vContent(6), vContent(7), vContent(8), sTitle, bOverlap, sModule.EPOCH.AddSeconds(FileID + UTC2), sModule.TranslateCatShort(CInt(vContent(3)), CInt(vContent(4))), CInt(IIf(bEro, 1, 0)), sModule.StripChar(vContent(5), False), TranslateInfo(CInt(vContent(3)), vContent(7)))
+                                out.Rows.Add(hSize, FileID, hCat, CInt(vContent(3)), CInt(vContent(4)), vContent(5), vContent(6), vContent(7), vContent(8), sTitle, bOverlap, sModule.EPOCH.AddSeconds(FileID + UtcOffset), sModule.TranslateCatShort(CInt(vContent(3)), CInt(vContent(4))), CInt(IIf(bEro, 1, 0)), sModule.StripChar(vContent(5), False), TranslateInfo(CInt(vContent(3)), vContent(7)))
                                 idlist.Add(SpotId, ID)
                                 ID += 1
                             End If
