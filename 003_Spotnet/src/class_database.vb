@@ -149,7 +149,7 @@ Class cDatabase
     End Function
 
     Private Function IsEro(ByVal hCat As Long, ByRef sVal As String) As Long
-        If hCat <> 0 Then Return 0
+        If hCat <> SpotCategories.Documentaires_films Then Return 0
         If sVal.Contains("d23|") Then Return 1
         If sVal.Contains("d24|") Then Return 1
         If sVal.Contains("d25|") Then Return 1
@@ -174,7 +174,6 @@ Class cDatabase
         Dim bID As Integer = 0
         Dim sLast As Integer = -1
         Dim out As String = ""
-        Dim iTmp As Long = 0
 
         Try
             Select Case hCat
